@@ -61,7 +61,11 @@ Public Class JobTests
     End Function
 
     ' Clicks a point of the choice window; the points are the buttons' centres in Form1.Designer.vb.
+    ' Under Mono the form's first window is replaced by another as Form1_Load sets ShowInTaskbar,
+    ' so the newest is looked up again once it has settled.
     Private Shared Sub Click(x As Integer, y As Integer)
+        WaitWindow("DZLP")
+        Thread.Sleep(1000)
         Xdotool("mousemove --window " & WaitWindow("DZLP") & " " & x & " " & y & " click 1")
     End Sub
 
