@@ -14,6 +14,8 @@ Public Class JobTests
     Private ReadOnly Saved As String = Path.Combine(Home, "Desktop", "DayZCommanderSave.txt")
     Private ReadOnly Param As String = File.ReadAllText(Path.Combine(Bin, "config.cfg"))
     Private ReadOnly Started As New List(Of Process)
+    Private Shared ReadOnly Empty As String = "<Settings><" & Tag & "/></Settings>"
+    Private Shared ReadOnly Existing As String = "<Settings>" & Element("-old") & "</Settings>"
 
     Public Sub New()
         Directory.CreateDirectory(Path.GetDirectoryName(Settings))
@@ -89,7 +91,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub InstallsIntoEmptyElementAndExits()
-        AssertExits(StartProgram("<Settings><" & Tag & "/></Settings>"))
+        AssertExits(StartProgram(Empty))
         Assert.Equal("<Settings>" & Element(Param) & "</Settings>", File.ReadAllText(Settings))
     End Sub
 
@@ -99,7 +101,7 @@ Public Class JobTests
         Dim p = StartProgram(content)
         If override Then Click(77, 40)
         Dim first = ClickOK()
-        Dim second = WaitWindow("DZCLP", first)
+        WaitWindow("DZCLP", first)
         Assert.False(p.HasExited)
         Assert.Equal(content, File.ReadAllText(Settings))
         commander.Kill()
@@ -111,22 +113,21 @@ Public Class JobTests
 
     <Fact>
     Public Sub WaitsForDayZCommanderBeforeInstalling()
-        WaitsForDayZCommander("<Settings><" & Tag & "/></Settings>", False)
+        WaitsForDayZCommander(Empty, False)
     End Sub
 
     <Fact>
     Public Sub WaitsForDayZCommanderBeforeOverriding()
-        WaitsForDayZCommander("<Settings>" & Element("-old") & "</Settings>", True)
+        WaitsForDayZCommander(Existing, True)
     End Sub
 
     <Fact>
     Public Sub ExistingParameterOpensChoiceWindow()
-        Dim content = "<Settings>" & Element("-old") & "</Settings>"
-        Dim p = StartProgram(content)
+        Dim p = StartProgram(Existing)
         WaitWindow("DZLP")
         Thread.Sleep(1000)
         Assert.False(p.HasExited)
-        Assert.Equal(content, File.ReadAllText(Settings))
+        Assert.Equal(Existing, File.ReadAllText(Settings))
     End Sub
 
     <Fact>
@@ -139,8 +140,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub SaveOldAppendsToDesktopFileAndStaysOpen()
-        Dim content = "<Settings><a/>" & Element("-old") & "</Settings>"
-        Dim p = StartProgram(content)
+        Dim p = StartProgram(Existing)
         Click(211, 40)
         Dim first = ClickOK()
         Click(211, 40)
@@ -148,16 +148,15 @@ Public Class JobTests
         Thread.Sleep(1000)
         Assert.False(p.HasExited)
         Assert.Equal("-old" & vbNewLine & "-old" & vbNewLine, File.ReadAllText(Saved))
-        Assert.Equal(content, File.ReadAllText(Settings))
+        Assert.Equal(Existing, File.ReadAllText(Settings))
     End Sub
 
     <Fact>
     Public Sub CancelExitsAndLeavesFileUnchanged()
-        Dim content = "<Settings>" & Element("-old") & "</Settings>"
-        Dim p = StartProgram(content)
+        Dim p = StartProgram(Existing)
         Click(346, 40)
         AssertExits(p)
-        Assert.Equal(content, File.ReadAllText(Settings))
+        Assert.Equal(Existing, File.ReadAllText(Settings))
         Assert.False(File.Exists(Saved))
     End Sub
 End Class
