@@ -49,6 +49,10 @@ Public Class Form1
         start = InStr(content, "<_additionalStartupParameters>")
         last = InStr(content, "</_additionalStartupParameters>") + _
         Len("</_additionalStartupParameters>")
+        If start = 0 Then
+            MsgBox("No Launchparameter found in the DayZ Commander settings!")
+            Exit Sub
+        End If
 
         ' InStr is 1-based, so start - 1 is the 0-based index, and last points just past the
         ' closing tag, so last - start spans the whole element. Example: opening tag at 5 and
@@ -71,6 +75,10 @@ Public Class Form1
         Len("<_additionalStartupParameters>")
         Dim last As Integer
         last = InStr(content, "</_additionalStartupParameters>")
+        If last = 0 Then
+            MsgBox("No Launchparameter found in the DayZ Commander settings!")
+            Exit Sub
+        End If
         ' Only the text between the tags is saved, and the file is appended to, so repeated saves
         ' accumulate.
         My.Computer.FileSystem.WriteAllText(System.Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\DayZCommanderSave.txt", content.Substring(start - 1, last - start) & vbNewLine, True)

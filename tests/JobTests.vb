@@ -152,6 +152,19 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub MissingElementIsReportedByOverrideAndSave()
+        Dim p = StartProgram("<Settings/>")
+        Click(77, 40)
+        Dim first = ClickOK()
+        Click(211, 40)
+        ClickOK(first)
+        Thread.Sleep(1000)
+        Assert.False(p.HasExited)
+        Assert.Equal("<Settings/>", File.ReadAllText(Settings))
+        Assert.False(File.Exists(Saved))
+    End Sub
+
+    <Fact>
     Public Sub CancelExitsAndLeavesFileUnchanged()
         Dim p = StartProgram(Existing)
         Click(346, 40)
